@@ -11,7 +11,7 @@ Public Class FrmBorrar
 
     Private Sub FrmBorrar_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         getResources()
-        System.IO.Directory.CreateDirectory(strPathDestFiles)
+        System.IO.Directory.CreateDirectory(strPathDestFiles.Replace("\", IO.Path.DirectorySeparatorChar))
         TxbPosSource.Text = "C:\POS\POS-B"
 
         TxbSNCUTvis(False)
@@ -29,7 +29,7 @@ Public Class FrmBorrar
         Catch ex As Exception
         End Try
         Try
-            System.IO.File.Delete(CurDir() & "\SNCUT2.exe")
+            System.IO.File.Delete(CurDir() & "\SNCUT2k.exe")
         Catch ex As Exception
         End Try
         Try
@@ -45,7 +45,7 @@ Public Class FrmBorrar
         Catch ex As Exception
         End Try
         Try
-            System.IO.File.Delete(strPathDestFiles & "\SNCUT2.exe")
+            System.IO.File.Delete(strPathDestFiles & "\SNCUT2k.exe")
         Catch ex As Exception
         End Try
         Try
@@ -116,8 +116,8 @@ Public Class FrmBorrar
     Private Sub BgWLoad_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BgWLoad.RunWorkerCompleted
         CboSource.Items.AddRange(lstCboItems.ToArray)
         CboSource.Sorted = True
-        ' The second figure is ProgressBar1.Value, the last index the loader reported.
-        LblSrcRecCount.Text = intCountSrc.ToString("##,##0") & " / " & ProgressBar1.Value.ToString("##,##0")
+        ' The second figure is ProgressBar1.Maximum, the file's record count.
+        LblSrcRecCount.Text = intCountSrc.ToString("##,##0") & " / " & ProgressBar1.Maximum.ToString("##,##0")
         LblMsg.Text = ""
     End Sub
 
@@ -516,10 +516,10 @@ Public Class FrmBorrar
             colQry2 = String.Empty
         End Try
         ' Single quotes in the typed text are doubled so they cannot end the filter's string
-        ' literal. Each column is matched as a prefix.
-        Return "[" & colQry0 & "] like '" & strQry0.Replace("'", "''") & "%'" & " AND " &
-               "[" & colQry1 & "] like '" & strQry1 & "%'" & " AND " &
-               "[" & colQry2 & "] like '" & strQry2 & "%'"
+        ' literal. Each column is matched as a prefix, and a column the table lacks is left out.
+        Return "[" & colQry0 & "] like '" & strQry0.Replace("'", "''") & "%'" &
+               If(colQry1 = "", "", " AND [" & colQry1 & "] like '" & strQry1 & "%'") &
+               If(colQry2 = "", "", " AND [" & colQry2 & "] like '" & strQry2 & "%'")
     End Function
 
     Private Sub BtnDelete_Click(sender As Object, e As EventArgs) Handles BtnDelete.Click
@@ -529,7 +529,7 @@ Public Class FrmBorrar
     Sub Borrar()
         Try
             ' Creamos el directorio donde guardaremos la copia del archivo original
-            System.IO.Directory.CreateDirectory(strPathDestFiles)
+            System.IO.Directory.CreateDirectory(strPathDestFiles.Replace("\", IO.Path.DirectorySeparatorChar))
 
             ' Any nonzero argument backs up every listed kind, not only the kind being deleted.
             ' This is done before the worker touches the data file.

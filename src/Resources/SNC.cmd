@@ -1,0 +1,1 @@
+SNCUT2k.exe < SNCd
