@@ -3,9 +3,9 @@
 ' the records marked deleted (first byte 0), 9 or the end of input ends it.
 Module SNCUT2k
     Sub Main()
-        Dim strOpc As String = Console.ReadLine()
-        Do Until strOpc Is Nothing OrElse strOpc.Trim = "9"
-            Select Case strOpc.Trim
+        Dim strOpc As String = Console.ReadLine()?.Trim
+        Do Until strOpc Is Nothing OrElse strOpc = "9"
+            Select Case strOpc
                 Case "3", "4"
                     Dim strArchivo As String = Console.ReadLine().Trim
                     Dim bytDatos() As Byte = IO.File.ReadAllBytes(strArchivo)
@@ -17,7 +17,7 @@ Module SNCUT2k
                     Next
                     Dim lstVivos As List(Of Byte()) = lstRegs.Where(Function(r) r(0) <> 0).ToList
                     Dim intBorrados As Integer = lstRegs.Count - lstVivos.Count
-                    If strOpc.Trim = "4" Then
+                    If strOpc = "4" Then
                         Console.WriteLine(strArchivo & ": " & lstRegs.Count & " registros, " & intBorrados & " marcados como borrados")
                     Else
                         IO.File.WriteAllBytes(strArchivo, lstVivos.SelectMany(Function(r) r).ToArray)
@@ -26,7 +26,7 @@ Module SNCUT2k
                 Case Else
                     Console.WriteLine("Opcion desconocida: " & strOpc)
             End Select
-            strOpc = Console.ReadLine()
+            strOpc = Console.ReadLine()?.Trim
         Loop
     End Sub
 End Module
