@@ -55,7 +55,7 @@ Public Class FrmBorrar
     End Sub
 
     Private Sub BtnAbrir_Click(sender As Object, e As EventArgs) Handles BtnAbrir.Click
-        OpenPOSFile()
+        If Not BgWLoad.IsBusy AndAlso Not BgwDelete.IsBusy Then OpenPOSFile()
     End Sub
 
     Sub OpenPOSFile()
@@ -710,7 +710,7 @@ Public Class FrmBorrar
             ' Initialize a list containing all of the commands that need to be run in the batch file
             Dim BatchCommandsArray As New List(Of String) From
             {
-                batchFile & " > " & outputFile
+                """" & batchFile & """ > """ & outputFile & """"
             }
 
             ' Pass the list to this function, and the results will be output in the txt file

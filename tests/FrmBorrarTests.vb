@@ -3,7 +3,8 @@ Public Class FrmBorrarTests
     Implements IDisposable
 
     Private ReadOnly strCarpeta As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
-    Private ReadOnly strPosB As String = IO.Path.Combine(strCarpeta, "POS", "POS-B")
+    ' La carpeta del archivo lleva un espacio.
+    Private ReadOnly strPosB As String = IO.Path.Combine(strCarpeta, "Mi POS", "POS-B")
     Private ReadOnly lstRegs As New List(Of Byte()) From {
         Reg(1, "001600", 23, "TIENDA DE PRUEBA"),
         Reg(1, "18", 3, "00002", 23, "PLU DOS"),
@@ -75,7 +76,10 @@ Public Class FrmBorrarTests
 
     <Fact>
     Sub Abrir_ListaLosTiposPresentesYCuentaLosRegistros()
+        ' Un segundo clic que llega durante la carga no hace nada.
+        Dim arClic As IAsyncResult = frm.BeginInvoke(New Action(AddressOf frm.BtnAbrir.PerformClick))
         Abrir()
+        frm.EndInvoke(arClic)
         Assert.Equal({"Clientes", "Empleados", "PLUs", "SKUs", "Tableros", "Terminales"}, frm.CboSource.Items.Cast(Of String))
         Assert.Equal("TIENDA DE PRUEBA", frm.LblPosSourceInfo.Text.Trim)
         Assert.Equal("11 / 14", frm.LblSrcRecCount.Text)
