@@ -458,7 +458,7 @@ Public Class FrmBorrar
         If dt.Rows.Count > 0 Then
             ' The grid is bound to a sorted copy, so the PosR tables keep file order and later
             ' filters apply to the copy only.
-            dt.DefaultView.Sort = dt.Columns(0).ColumnName.ToString & " ASC"
+            dt.DefaultView.Sort = dt.Columns(0).ColumnName & " ASC"
             dt = dt.DefaultView.ToTable()
         End If
         PosR.FormatoDataGridView(dgv, False, True)
@@ -479,7 +479,7 @@ Public Class FrmBorrar
             dtTableQry = DGVSourcePlus.DataSource
             Dim strQry As String
             Try
-                colQry0 = dtTableQry.Columns(intCol).ColumnName.ToString
+                colQry0 = dtTableQry.Columns(intCol).ColumnName
             Catch ex As Exception
                 colQry0 = String.Empty
             End Try
@@ -501,17 +501,17 @@ Public Class FrmBorrar
         strQry0 = TxbQry0.Text
 
         Try
-            colQry0 = dtTableQry.Columns(0).ColumnName.ToString
+            colQry0 = dtTableQry.Columns(0).ColumnName
         Catch ex As Exception
             colQry0 = String.Empty
         End Try
         Try
-            colQry1 = dtTableQry.Columns(1).ColumnName.ToString
+            colQry1 = dtTableQry.Columns(1).ColumnName
         Catch ex As Exception
             colQry1 = String.Empty
         End Try
         Try
-            colQry2 = dtTableQry.Columns(2).ColumnName.ToString
+            colQry2 = dtTableQry.Columns(2).ColumnName
         Catch ex As Exception
             colQry2 = String.Empty
         End Try
@@ -551,17 +551,17 @@ Public Class FrmBorrar
                 ProgressBar1.Maximum = DGVSourcePlus.SelectedRows.Count
             Else
                 Select Case True
-                    Case itemToRem.ToString.StartsWith("PLU")
+                    Case itemToRem.StartsWith("PLU")
                         ProgressBar1.Maximum = PosR.lstSrcPlus.Count
-                    Case itemToRem.ToString.StartsWith("SKU")
+                    Case itemToRem.StartsWith("SKU")
                         ProgressBar1.Maximum = PosR.lstSrcSKU.Count
-                    Case itemToRem.ToString.StartsWith("Tab")
+                    Case itemToRem.StartsWith("Tab")
                         ProgressBar1.Maximum = PosR.lstSrcTabs.Count
-                    Case itemToRem.ToString.StartsWith("Emp")
+                    Case itemToRem.StartsWith("Emp")
                         ProgressBar1.Maximum = PosR.lstSrcEmps.Count
-                    Case itemToRem.ToString.StartsWith("Cli")
+                    Case itemToRem.StartsWith("Cli")
                         ProgressBar1.Maximum = PosR.lstSrcHAGF.Count
-                    Case itemToRem.ToString.StartsWith("Term")
+                    Case itemToRem.StartsWith("Term")
                         ProgressBar1.Maximum = PosR.lstSrcTerm.Count
                 End Select
 
@@ -590,17 +590,17 @@ Public Class FrmBorrar
             Next
         Else
             Select Case True
-                Case itemToRem.ToString.StartsWith("PLU")
+                Case itemToRem.StartsWith("PLU")
                     BulkDeleteRecs(PosR.lstSrcPlus)
-                Case itemToRem.ToString.StartsWith("SKU")
+                Case itemToRem.StartsWith("SKU")
                     BulkDeleteRecs(PosR.lstSrcSKU)
-                Case itemToRem.ToString.StartsWith("Tab")
+                Case itemToRem.StartsWith("Tab")
                     BulkDeleteRecs(PosR.lstSrcTabs)
-                Case itemToRem.ToString.StartsWith("Emp")
+                Case itemToRem.StartsWith("Emp")
                     BulkDeleteRecs(PosR.lstSrcEmps)
-                Case itemToRem.ToString.StartsWith("Cli")
+                Case itemToRem.StartsWith("Cli")
                     BulkDeleteRecs(PosR.lstSrcHAGF)
-                Case itemToRem.ToString.StartsWith("Term")
+                Case itemToRem.StartsWith("Term")
                     BulkDeleteRecs(PosR.lstSrcTerm)
             End Select
         End If
