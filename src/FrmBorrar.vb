@@ -859,7 +859,7 @@ Public Class FrmBorrar
         End If
     End Sub
 
-    Private Delegate Sub TxbMsgTextInvoker(ByVal srt As String)
+    Private Delegate Sub TxbMsgTextInvoker(ByVal str As String)
     Sub TxbMsgText(ByVal str As String)
         If Me.LblMsg.InvokeRequired Then
             Dim x As New TxbMsgTextInvoker(AddressOf TxbMsgText)
@@ -868,17 +868,17 @@ Public Class FrmBorrar
             Me.LblMsg.Text = Me.LblMsg.Text & str & vbCrLf
         End If
     End Sub
-    Private Delegate Sub LblPosSourceInfoInvoker(ByVal srt As String)
+    Private Delegate Sub LblPosSourceInfoInvoker(ByVal str As String)
     Sub LblPosSourceInfoTxt(ByVal str As String)
         If Me.LblPosSourceInfo.InvokeRequired Then
-            Dim x As New TxbMsgTextInvoker(AddressOf LblPosSourceInfoTxt)
+            Dim x As New LblPosSourceInfoInvoker(AddressOf LblPosSourceInfoTxt)
             Me.LblPosSourceInfo.BeginInvoke(x, New Object() {str})
         Else
             Me.LblPosSourceInfo.Text = str
         End If
     End Sub
 
-    Private Delegate Sub TxbSNCUTTxtInvoker(ByVal srt As String)
+    Private Delegate Sub TxbSNCUTTxtInvoker(ByVal str As String)
     Sub TxbSNCUTTxt(ByVal str As String)
         If Me.TxbSNCUT.InvokeRequired Then
             Dim x As New TxbSNCUTTxtInvoker(AddressOf TxbSNCUTTxt)
