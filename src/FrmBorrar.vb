@@ -126,7 +126,7 @@ Public Class FrmBorrar
         PosR.lstSrcEmps.Clear()
         PosR.lstSrcTabs.Clear()
         PosR.lstSrcSKU.Clear()
-        PosR.lstSrcHAGF.Clear()
+        PosR.lstSrcHAGC.Clear()
 
         PosR.lstSrcTermNums.Clear()
         PosR.lstSrcTerm.Clear()
@@ -158,7 +158,7 @@ Public Class FrmBorrar
 
                 ElseIf (PosR.POSRSourceArray(intI).StartsWith(PosR.StrToHex("16"))) Then
                     CargaSourceHAGCaTabla(PosR.POSRSourceArray(intI), intI + 1)
-                    PosR.lstSrcHAGF.Add(PosR.POSRSourceArray(intI) & "," & intI + 1)
+                    PosR.lstSrcHAGC.Add(PosR.POSRSourceArray(intI) & "," & intI + 1)
 
                 ElseIf (PosR.POSRSourceArray(intI).StartsWith(PosR.StrToHex("17"))) Then
                     ' Records with these prefixes are skipped entirely. They are neither shown,
@@ -237,7 +237,7 @@ Public Class FrmBorrar
             If PosR.lstSrcTabs.Count > 0 Then
                 lstCboItems.Add("Tableros")
             End If
-            If PosR.lstSrcHAGF.Count > 0 Then
+            If PosR.lstSrcHAGC.Count > 0 Then
                 lstCboItems.Add("Clientes")
             End If
             If PosR.lstSrcTerm.Count > 0 Then
@@ -251,7 +251,7 @@ Public Class FrmBorrar
             End If
 
             ' Sumamos, todos registros menos promos. y cambios de precio
-            intCountSrc = PosR.lstSrcEmps.Count + PosR.lstSrcHAGF.Count +
+            intCountSrc = PosR.lstSrcEmps.Count + PosR.lstSrcHAGC.Count +
                 PosR.lstSrcPlus.Count + PosR.lstSrcSKU.Count +
                 PosR.lstSrcTabs.Count + PosR.lstSrcTerm.Count
         Catch ex As Exception
@@ -560,7 +560,7 @@ Public Class FrmBorrar
                     Case itemToRem.StartsWith("Emp")
                         ProgressBar1.Maximum = PosR.lstSrcEmps.Count
                     Case itemToRem.StartsWith("Cli")
-                        ProgressBar1.Maximum = PosR.lstSrcHAGF.Count
+                        ProgressBar1.Maximum = PosR.lstSrcHAGC.Count
                     Case itemToRem.StartsWith("Term")
                         ProgressBar1.Maximum = PosR.lstSrcTerm.Count
                 End Select
@@ -599,7 +599,7 @@ Public Class FrmBorrar
                 Case itemToRem.StartsWith("Emp")
                     BulkDeleteRecs(PosR.lstSrcEmps)
                 Case itemToRem.StartsWith("Cli")
-                    BulkDeleteRecs(PosR.lstSrcHAGF)
+                    BulkDeleteRecs(PosR.lstSrcHAGC)
                 Case itemToRem.StartsWith("Term")
                     BulkDeleteRecs(PosR.lstSrcTerm)
             End Select
@@ -845,8 +845,8 @@ Public Class FrmBorrar
         If (PosR.lstSrcTabs.Count > 0 AndAlso intSav <> 0) Then
             SaveRecsToBin(PosR.lstSrcTabs, 1)
         End If
-        If (PosR.lstSrcHAGF.Count > 0 AndAlso intSav <> 0) Then
-            SaveRecsToBin(PosR.lstSrcHAGF, 2)
+        If (PosR.lstSrcHAGC.Count > 0 AndAlso intSav <> 0) Then
+            SaveRecsToBin(PosR.lstSrcHAGC, 2)
         End If
         If (PosR.lstSrcTerm.Count > 0 AndAlso intSav <> 0) Then
             SaveRecsToBin(PosR.lstSrcTerm, 3)

@@ -7,7 +7,7 @@ Module PosR
     Public lstSrcEmps As New List(Of String)
     Public lstSrcTabs As New List(Of String)
     Public lstSrcSKU As New List(Of String)
-    Public lstSrcHAGF As New List(Of String)
+    Public lstSrcHAGC As New List(Of String)
     Public lstSrcTerm As New List(Of String)
     Public lstSrcTermNums As New List(Of String)
 
